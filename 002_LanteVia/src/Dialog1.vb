@@ -1,0 +1,2 @@
+Friend Class Dialog1
+End Class
