@@ -251,7 +251,7 @@ Module Main
     End Function
     Public Sub RunUpdater()
         Dim Updater As New Updater
-        Dim V As FileVersionInfo = Process.GetCurrentProcess.MainModule.FileVersionInfo
+        Dim V As FileVersionInfo = FileVersionInfo.GetVersionInfo(Reflection.Assembly.GetExecutingAssembly.Location)
         ' The process exits only when Update reports True; otherwise startup continues.
         If Updater.Update(UpdaterSite, V) Then
             Shutdown(ExitCodes.UpdatingSoftware)

@@ -27,7 +27,7 @@ Public Class XTrees
             New System.IO.DirectoryInfo(AOPath & "\cd_image\data\db")
 
         ' OPEN DATABASE.DAT COMPONENT
-        For Each dbf As FileInfo In files.GetFiles("ResourceDatabase.*")
+        For Each dbf As FileInfo In files.GetFiles("ResourceDatabase.*").OrderBy(Function(f) f.Name, StringComparer.Ordinal)
             ' The regex dot matches any character and is unanchored, so any path containing this
             ' text is taken. DAT order must follow the split sequence, because SegRead picks files
             ' by position.
@@ -191,6 +191,8 @@ Public Class XTrees
             DAT(dat_file_index + 1).Stream.BaseStream.Seek(BlockOffset, SeekOrigin.Begin)
             NextLen = Count - CurLen
             NextBuff = DAT(dat_file_index + 1).Stream.ReadBytes(NextLen)
+            ' The next read without CalcDF goes on in the file this one ended in.
+            dat_file_index += 1
             Return ArrayMerge(CurBuff, NextBuff)
         End If
     End Function

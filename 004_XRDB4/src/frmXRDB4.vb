@@ -30,7 +30,7 @@ Public Class frmXRDB4
 
       lblAOVersion.Text = PatchVersion(".")
       ' {VER} in the legal label becomes the product version of the running executable.
-      lblLegal.Text = lblLegal.Text.Replace("{VER}", Process.GetCurrentProcess.MainModule.FileVersionInfo.ProductVersion)
+      lblLegal.Text = lblLegal.Text.Replace("{VER}", FileVersionInfo.GetVersionInfo(Reflection.Assembly.GetExecutingAssembly.Location).ProductVersion)
 
       ' Plugins load before the data file scan and the jobs, because selecting a plugin sets
       ' Plugin and LastPlugin. btnExtract_Click and btnParse_Click require Plugin, and the file

@@ -105,25 +105,32 @@ Public NotInheritable Class gzbFile
                 MS.Write(Chunk, 0, N)
                 Remaining -= N
             Loop
-            Dim B(Count) As Byte
+            Dim B(Count - 1) As Byte
             ' GetBuffer returns the stream's internal array, which can be longer than the data
             ' written, so only the first Count bytes are copied out.
             Array.Copy(MS.GetBuffer(), B, Count)
             Return B
         End Using
     End Function
+    ''' <summary>Fills B from the GZip stream, which can return fewer bytes than asked for; at the end of the stream the rest stays 0.</summary>
+    Private Sub Fill(ByVal B() As Byte)
+        Dim N As Integer = 0, R As Integer = 1
+        Do While N < B.Length AndAlso R > 0
+            R = GZ.Read(B, N, B.Length - N) : N += R
+        Loop
+    End Sub
     ''' <summary>Read 32 bit Integer from gzb File</summary>
     ''' <returns>32 bit Integer</returns>
     Public Function ReadInt32() As Integer
         Dim B(3) As Byte
-        GZ.Read(B, 0, 4)
+        Fill(B)
         Return BitConverter.ToInt32(B, 0)
     End Function
     ''' <summary>Read 64 bit UInteger from gzb File</summary>
     ''' <returns>64 bit UInteger</returns>
     Public Function ReadUInt64() As ULong
         Dim B(7) As Byte
-        GZ.Read(B, 0, 8)
+        Fill(B)
         Return BitConverter.ToUInt64(B, 0)
     End Function
 
