@@ -5,7 +5,7 @@ Public Class Updater
         Dim Dialog As New Dialog1
         Dialog.Show()
         Dialog.Refresh()
-        Dim Path As String = FVI.FileName.Substring(0, FVI.FileName.LastIndexOf("\") + 1)
+        Dim Path As String = FVI.FileName.Substring(0, FVI.FileName.LastIndexOfAny("\/".ToCharArray) + 1)
         Dim Base As String = URI & "/software/" & FVI.ProductName & "/"
 
         Dim WC As New WebClient

@@ -62,16 +62,21 @@ Public Class Parser
         Worker.Priority = Priority
         Worker.Start()
         Do While Worker.IsAlive
-            lblStatus.Text = Status
-            pbProgress.Value = Math.Max(0, Math.Min(100, Progress))
-            If cmbPriority.SelectedIndex <> 4 - Priority Then cmbPriority.SelectedIndex = 4 - Priority
+            ShowState()
             DoEvents()
             Worker.Join(20)
         Loop
+        ShowState()
         RemoveHandler Plugin.Abort, AddressOf Plugin_Abort
         RemoveHandler Plugin.ChangePriority, AddressOf Plugin_ChangePriority
         Return Result
     End Function
+
+    Private Sub ShowState()
+        lblStatus.Text = Status
+        pbProgress.Value = Math.Max(0, Math.Min(100, Progress))
+        If cmbPriority.SelectedIndex <> 4 - Priority Then cmbPriority.SelectedIndex = 4 - Priority
+    End Sub
 
     Public Sub ForceAbort(ByVal Msg As String)
         AbortMsg = Msg
