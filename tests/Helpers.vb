@@ -98,9 +98,8 @@ Module Helpers
         AddHandler T.Tick, Sub()
                                For Each F As Form In Application.OpenForms
                                    If Not F.GetType.Name.Contains("MessageBox") Then Continue For
-                                   For Each C As Control In F.Controls
-                                       If TypeOf C IsNot Button AndAlso C.Text <> "" Then Seen.Add(C.Text)
-                                   Next
+                                   ' Mono's message box draws its text; it keeps it in msgbox_text.
+                                   Seen.Add(CStr(F.GetType.GetField("msgbox_text", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(F)))
                                    For Each C As Control In F.Controls
                                        If TypeOf C Is Button AndAlso C.Text.Replace("&", "") = Queue.Peek Then
                                            Queue.Dequeue()
@@ -186,4 +185,36 @@ Module Helpers
             Return String.Join(";", Array.ConvertAll(R, Function(Q) String.Format("{0} {1} {2} {3} {4}", Q.Target, Q.AttrNum, Q.MainOp, Q.AttrValue, Q.ChildOp)))
         End Function
     End Class
+End Module
+
+Module Programs
+    ''' <summary>A copy of the program's folder (exe, libraries, Config, Plugins) with this config.</summary>
+    Function ProgramFolder(ByVal Config As String) As String
+        Dim D As String = TempDir()
+        For Each F As String In Directory.GetFiles(XRDB4.AppPath())
+            File.Copy(F, Path.Combine(D, Path.GetFileName(F)))
+        Next
+        For Each Sub_ As String In {"Config", "Plugins"}
+            Directory.CreateDirectory(Path.Combine(D, Sub_))
+            For Each F As String In Directory.GetFiles(Path.Combine(XRDB4.AppPath(), Sub_))
+                File.Copy(F, Path.Combine(D, Sub_, Path.GetFileName(F)))
+            Next
+        Next
+        File.WriteAllText(Path.Combine(D, "Config", "XRDB4.cfg"), Config)
+        Return D
+    End Function
+
+    ''' <summary>Starts XRDB4.exe from that folder and presses Enter on whatever it shows until it exits.</summary>
+    Function RunXRDB4(ByVal Folder As String, ByVal Args As String) As Integer
+        Dim P As New ProcessStartInfo("mono", """" & Path.Combine(Folder, "XRDB4.exe") & """ " & Args) With {.UseShellExecute = False, .WorkingDirectory = Folder}
+        P.EnvironmentVariables("MONO_IOMAP") = "all"
+        Using Proc As Process = Process.Start(P)
+            For i As Integer = 1 To 120
+                If Proc.WaitForExit(500) Then Return Proc.ExitCode
+                If i Mod 4 = 0 Then Process.Start(New ProcessStartInfo("xdotool", "key Return") With {.UseShellExecute = False}).WaitForExit()
+            Next
+            Proc.Kill()
+            Throw New TimeoutException(Args)
+        End Using
+    End Function
 End Module

@@ -1,0 +1,73 @@
+Imports XRDB4
+
+Public Class ProgramTests
+    <Fact>
+    Public Sub The_Program_Starts_With_Its_Config_And_Quits_With_NoError()
+        Dim AO As String = MakeAOInstall("version 18.08.52")
+        Dim Folder As String = ProgramFolder("[Settings]" & vbCrLf & "AOPath = """ & AO & """" & vbCrLf)
+        ' Without the config's AO path the start would stop at the "Invalid AO Install Path" box.
+        Assert.Equal(ExitCodes.NoError, CType(RunXRDB4(Folder, "-Q"), ExitCodes))
+    End Sub
+
+    <Fact>
+    Public Sub A_Batch_Extract_Without_ResourceDatabase_Files_Ends_With_InvalidAOFolder()
+        Dim AO As String = MakeAOInstall("version 18.08.52")
+        File.Delete(Path.Combine(AO, "cd_image", "data", "db", "ResourceDatabase.dat"))
+        Dim Folder As String = ProgramFolder("")
+        Assert.Equal(ExitCodes.InvalidAOFolder, CType(RunXRDB4(Folder, "-A """ & AO & """ -L " & SimpleSQL & " -E """ & TempDir() & """ -X -Q"), ExitCodes))
+    End Sub
+
+    <Fact>
+    Public Sub Plugins_Are_Found_And_The_Last_One_Is_Reselected()
+        LastPlugin = SimpleSQL
+        Dim F As frmXRDB4 = NewForm()
+        Assert.True(F.LoadPlugins())
+        Assert.Equal({"XRDB4_SimpleSQL", "XRDB4_SimpleSQL"}, {F.lvPlugins.Items(0).Text, F.lvPlugins.Items(0).SubItems(1).Text})
+        Assert.Equal(SimpleSQL, Main.Plugin.GetType.FullName)
+        Assert.Equal({"Items 0xF4254", "NanoPrograms 0xFDE85"}, F.lvExtractTypes.Items.Cast(Of ListViewItem).Select(Function(I) I.SubItems(1).Text & " " & I.SubItems(2).Text))
+        ' A plugin that is gone falls back to the first one found.
+        LastPlugin = "Gone.Plugin"
+        Assert.False(F.LoadPlugins())
+        Assert.Equal(0, F.lvPlugins.SelectedIndices(0))
+        Assert.Equal(SimpleSQL, LastPlugin)
+    End Sub
+
+    <Fact>
+    Public Sub Data_Files_Are_Listed_By_Version_And_Plugin()
+        ExtractPath = TempDir() : LastPlugin = SimpleSQL
+        Dim Mine As String = Path.Combine(ExtractPath, "XRDB4_SimpleSQL-XRDB4_SimpleSQL_")
+        Dim Old As String = WriteDataFile(Mine & "18-08-51-00.xrdb4", "18.08.51")
+        Dim Newer As String = WriteDataFile(Mine & "18-08-52-00.xrdb4", "18.08.52")
+        Dim Other As String = WriteDataFile(Path.Combine(ExtractPath, "Other-Plugin_18-08-53-00.xrdb4"), "18.08.53")
+        Using G As New Compression.GZipStream(File.Create(Path.Combine(ExtractPath, "XRDB4_SimpleSQL-XRDB4_SimpleSQL_old.xrdb4")), Compression.CompressionMode.Compress)
+            G.Write(New Byte(15) {}, 0, 16)
+        End Using
+        Dim F As frmXRDB4 = NewForm()
+        ' The newest file is the newer one, the next newest the older one; the bad header is left out.
+        Assert.Equal(Newer, NewData)
+        Assert.Equal(Old, OldData)
+        Assert.Equal(2, F.lbParseNew.Items.Count)
+        Assert.Equal(2, F.lbParseOld.Items.Count)
+        F.chkParsePluginOnly.Checked = False
+        Assert.Equal(Other, NewData)
+        Assert.Equal(Newer, OldData)
+        Assert.Equal(3, F.lbParseNew.Items.Count)
+    End Sub
+
+    <Fact>
+    Public Sub Patch_Versions_Pack_And_Unpack()
+        Assert.Equal(18085200, pvInt(" 18.8.52_EP1" & vbCrLf))
+        Assert.Equal(14020103, pvInt("14.2.1.3"))
+        Assert.Equal("18.08.52.00", pvStr(18085200))
+        Assert.Equal("01-02-03-04", pvStr(1020304, "-"))
+    End Sub
+
+    <Fact>
+    Public Sub Data_Files_Are_Checked_By_Their_Header()
+        Dim D As String = TempDir()
+        Assert.True(CheckDataFile(WriteDataFile(Path.Combine(D, "ok.xrdb4"), "01.02.03")))
+        Assert.False(CheckDataFile(Path.Combine(D, "missing.xrdb4")))
+        Assert.False(CheckDataFile(New gzbFile.FileXRDB4Header With {.Marker = DEADC0DE, .IDTag = XRDB, .Version = VerNum - 1}))
+        Assert.False(CheckDataFile(New gzbFile.FileXRDB4Header With {.Marker = DEADC0DE, .IDTag = 0, .Version = VerNum}))
+    End Sub
+End Class
