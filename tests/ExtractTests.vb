@@ -20,16 +20,23 @@ Public Class ExtractTests
         Return ReadDataFile(Directory.GetFiles(ExtractPath, "*.xrdb4").Single)
     End Function
 
-    <Fact>
-    Public Sub Extract_Job_Writes_The_Checked_Types_And_Shows_Their_Counts()
-        AOPath = Install("18.08.52_EP1") : ExtractPath = TempDir() : LastPlugin = SimpleSQL
+    ''' <summary>Runs the Extract button as a batch job does (no closing message box).</summary>
+    Private Shared Function ExtractJob(ByVal Version As String, Optional ByVal Uncheck As Integer = -1) As frmXRDB4
+        AOPath = Install(Version) : ExtractPath = TempDir() : LastPlugin = SimpleSQL
         Dim F As frmXRDB4 = NewForm()
+        If Uncheck >= 0 Then F.lvExtractTypes.Items(Uncheck).Checked = False
         JobExtract = True
         Try
             F.btnExtract_Click(Nothing, Nothing)
         Finally
             JobExtract = False
         End Try
+        Return F
+    End Function
+
+    <Fact>
+    Public Sub Extract_Job_Writes_The_Checked_Types_And_Shows_Their_Counts()
+        Dim F As frmXRDB4 = ExtractJob("18.08.52_EP1")
         Assert.Equal("2", F.lvExtractTypes.Items(0).SubItems(3).Text)
         Assert.Equal("1", F.lvExtractTypes.Items(1).SubItems(3).Text)
         Dim FileName As String = Path.Combine(ExtractPath, "XRDB4_SimpleSQL-XRDB4_SimpleSQL_18-08-52-00.xrdb4")
@@ -41,15 +48,7 @@ Public Class ExtractTests
 
     <Fact>
     Public Sub Unchecked_Types_Are_Left_Out()
-        AOPath = Install("18.08.52") : ExtractPath = TempDir() : LastPlugin = SimpleSQL
-        Dim F As frmXRDB4 = NewForm()
-        F.lvExtractTypes.Items(0).Checked = False
-        JobExtract = True
-        Try
-            F.btnExtract_Click(Nothing, Nothing)
-        Finally
-            JobExtract = False
-        End Try
+        Dim F As frmXRDB4 = ExtractJob("18.08.52", Uncheck:=0)
         Assert.Equal(1, F.lvExtractTypes.Items(0).ImageIndex)
         Assert.Equal({2001}, ReadDataFile(Directory.GetFiles(ExtractPath).Single).Select(Function(R) R.RecordNum))
     End Sub
@@ -57,8 +56,10 @@ Public Class ExtractTests
     <Fact>
     Public Sub Records_Read_The_Same_Across_Split_Dat_Files()
         Dim Whole As List(Of gzbFile.FileXRDB4Record) = Extract(Install("18.08.52"), False)
-        ' 470 puts a record's header across the first split; 400 puts a payload across it.
-        For Each Size As Integer In {400, 470}
+        ' The data space starts with a 64-byte header, each record with a 34-byte one. The first
+        ' size puts the first payload across the split, the second the next record's header.
+        Dim FirstEnd As Integer = 64 + 34 + Whole(0).RecordLen
+        For Each Size As Integer In {FirstEnd - 5, FirstEnd + 10}
             Dim Split As List(Of gzbFile.FileXRDB4Record) = Extract(Install("18.08.52", "split " & Size), False)
             Assert.Equal(Whole.Select(Function(R) BitConverter.ToString(R.RecordData)), Split.Select(Function(R) BitConverter.ToString(R.RecordData)))
         Next

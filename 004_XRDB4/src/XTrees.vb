@@ -99,7 +99,8 @@ Public Class XTrees
         Dim KeyList As List(Of Integer) = IDX.Item(myKey)
 
         For Each ItemOffset As Integer In KeyList
-            Main.DoEvents()
+            ' Under Mono each DoEvents waits about 15 ms, so the form is served every 256 records.
+            If Counter Mod 256 = 0 Then Main.DoEvents()
 
             Dim lOffset As ULong = Abs(ItemOffset)
             ' Each record starts with a 34-byte header. The instance is at byte 10, the ID at 14,

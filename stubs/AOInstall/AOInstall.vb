@@ -121,18 +121,21 @@ Module AOInstall
             Next
         End If
 
-        ' The index: one block of entries, then a block whose next-block field is 0.
+        ' The index: blocks of up to 1000 entries, then a block whose next-block field is 0.
         Dim Idx As New BinaryWriter(File.Create(Path.Combine(Db, "ResourceDatabase.idx")))
         Idx.Write(New Byte(255) {})
         Idx.Seek(12, SeekOrigin.Begin) : Idx.Write(BlockOffset)
         Idx.Seek(72, SeekOrigin.Begin) : Idx.Write(256)
         Idx.Seek(184, SeekOrigin.Begin) : Idx.Write(Split)
         Idx.Seek(256, SeekOrigin.Begin)
-        Idx.Write(256 + 18 + Index.Count * 12) : Idx.Write(0) : Idx.Write(CShort(Index.Count)) : Idx.Write(New Byte(7) {})
-        For Each E As Integer() In Index
-            Dim T() As Byte = BitConverter.GetBytes(E(1))
-            Array.Reverse(T)
-            Idx.Write(E(0)) : Idx.Write(T) : Idx.Write(0)
+        For First As Integer = 0 To Index.Count - 1 Step 1000
+            Dim Count As Integer = Math.Min(1000, Index.Count - First)
+            Idx.Write(CInt(Idx.BaseStream.Position) + 18 + Count * 12) : Idx.Write(0) : Idx.Write(CShort(Count)) : Idx.Write(New Byte(7) {})
+            For Each E As Integer() In Index.GetRange(First, Count)
+                Dim T() As Byte = BitConverter.GetBytes(E(1))
+                Array.Reverse(T)
+                Idx.Write(E(0)) : Idx.Write(T) : Idx.Write(0)
+            Next
         Next
         Idx.Write(0)
         Idx.Close()
