@@ -1,4 +1,3 @@
-Imports System.Runtime.CompilerServices
 Imports XRDB4_Extras
 
 ' The program keeps its state in Main's fields, so the tests run one at a time.

@@ -6,7 +6,7 @@ Public Class ProgramTests
         Dim AO As String = MakeAOInstall("version 18.08.52")
         Dim Folder As String = ProgramFolder("[Settings]" & vbCrLf & "AOPath = """ & AO & """" & vbCrLf)
         ' Without the config's AO path the start would stop at the "Invalid AO Install Path" box.
-        Assert.Equal(ExitCodes.NoError, CType(RunXRDB4(Folder, "-Q"), ExitCodes))
+        Assert.Equal(ExitCodes.NoError, CType(Run(Path.Combine(Folder, "XRDB4.exe"), "-Q", 30), ExitCodes))
     End Sub
 
     <Fact>

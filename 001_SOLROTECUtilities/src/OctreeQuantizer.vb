@@ -1,4 +1,3 @@
-Imports System.Drawing
 Imports System.Drawing.Imaging
 Imports System.Runtime.InteropServices
 
@@ -43,8 +42,8 @@ Namespace ImageManipulation
                 Src.UnlockBits(Data)
             End Using
 
-            Root = New Node With {.IsLeaf = (MaxColorBits = 0)}
-            Leaves = If(Root.IsLeaf, 1, 0)
+            Root = New Node
+            Leaves = 0
             ReDim Reducible(MaxColorBits)
             For i As Integer = 0 To MaxColorBits
                 Reducible(i) = New List(Of Node)
