@@ -12,11 +12,15 @@ Module Helpers
         Return D
     End Function
 
-    ''' <summary>Runs a program under Mono with the environment the README's start command uses.</summary>
-    Function Run(ByVal Exe As String, ByVal Args As String, Optional ByVal Seconds As Integer = 60) As Integer
+    ''' <summary>A program under Mono, in its own folder, with the environment the README's start command uses.</summary>
+    Function Mono(ByVal Exe As String, ByVal Args As String) As ProcessStartInfo
         Dim P As New ProcessStartInfo("mono", """" & Exe & """ " & Args) With {.UseShellExecute = False, .WorkingDirectory = Path.GetDirectoryName(Exe)}
         P.EnvironmentVariables("MONO_IOMAP") = "all"
-        Using Proc As Process = Process.Start(P)
+        Return P
+    End Function
+
+    Function Run(ByVal Exe As String, ByVal Args As String, Optional ByVal Seconds As Integer = 60) As Integer
+        Using Proc As Process = Process.Start(Mono(Exe, Args))
             If Not Proc.WaitForExit(Seconds * 1000) Then Proc.Kill() : Throw New TimeoutException(Exe & " " & Args)
             Return Proc.ExitCode
         End Using
@@ -205,9 +209,7 @@ Module Programs
 
     ''' <summary>Starts XRDB4.exe from that folder and presses Enter on whatever it shows until it exits.</summary>
     Function RunXRDB4(ByVal Folder As String, ByVal Args As String) As Integer
-        Dim P As New ProcessStartInfo("mono", """" & Path.Combine(Folder, "XRDB4.exe") & """ " & Args) With {.UseShellExecute = False, .WorkingDirectory = Folder}
-        P.EnvironmentVariables("MONO_IOMAP") = "all"
-        Using Proc As Process = Process.Start(P)
+        Using Proc As Process = Process.Start(Mono(Path.Combine(Folder, "XRDB4.exe"), Args))
             For i As Integer = 1 To 120
                 If Proc.WaitForExit(500) Then Return Proc.ExitCode
                 If i Mod 4 = 0 Then Process.Start(New ProcessStartInfo("xdotool", "key Return") With {.UseShellExecute = False}).WaitForExit()
