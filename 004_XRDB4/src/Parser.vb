@@ -35,13 +35,6 @@ Public Class Parser
     Private Steps As New StringBuilder
     Private Latin1 As Encoding = Encoding.GetEncoding(28591)
 
-    ''' <summary>Thrown when a payload does not follow the format; the parse then Fails.</summary>
-    Private Class FormatFault
-        Inherits Exception
-        Public Sub New(ByVal Reason As String)
-            MyBase.New(Reason)
-        End Sub
-    End Class
     Private Class AbortFault
         Inherits Exception
     End Class
@@ -74,7 +67,7 @@ Public Class Parser
 
     Private Sub ShowState()
         lblStatus.Text = Status
-        pbProgress.Value = Math.Max(0, Math.Min(100, Progress))
+        pbProgress.Value = Progress
         If cmbPriority.SelectedIndex <> 4 - Priority Then cmbPriority.SelectedIndex = 4 - Priority
     End Sub
 
@@ -118,7 +111,7 @@ Public Class Parser
                 OldGZB = New gzbFile(OldData, FileMode.Open, Compression.CompressionMode.Decompress)
                 OldGZB.ReadHeader()
                 R = OldGZB.ReadRecord()
-                Do Until R.RecordType = 0 AndAlso R.RecordNum = 0 AndAlso R.RecordLen = 0
+                Do Until IsEnd(R)
                     OldCRC(R.RecordType & ":" & R.RecordNum) = R.RecordCRC
                     R = OldGZB.ReadRecord()
                 Loop
@@ -128,7 +121,7 @@ Public Class Parser
 
             Dim Seen As New HashSet(Of String)
             R = NewGZB.ReadRecord()
-            Do Until R.RecordType = 0 AndAlso R.RecordNum = 0 AndAlso R.RecordLen = 0
+            Do Until IsEnd(R)
                 Dim Key As String = R.RecordType & ":" & R.RecordNum
                 Dim State As XRDB4_Extras.Plugin.ChangeStates = XRDB4_Extras.Plugin.ChangeStates.Added
                 If OldCRC.ContainsKey(Key) Then
@@ -147,7 +140,7 @@ Public Class Parser
                 OldGZB.ReadHeader()
                 Offset = 16
                 R = OldGZB.ReadRecord()
-                Do Until R.RecordType = 0 AndAlso R.RecordNum = 0 AndAlso R.RecordLen = 0
+                Do Until IsEnd(R)
                     If Not Seen.Contains(R.RecordType & ":" & R.RecordNum) Then ParseRecord(R, XRDB4_Extras.Plugin.ChangeStates.Removed, Offset)
                     Offset += 24 + R.RecordLen
                     R = OldGZB.ReadRecord()
@@ -173,10 +166,10 @@ Public Class Parser
 
     ''' <summary>Calls the plugin; an exception inside it means Crashed, an abort after it stops the parse.</summary>
     Private Sub CallPlugin(ByVal Call_ As Action)
-        InPlugin = True
-        Call_()
-        InPlugin = False
-        If AbortRequested Then Throw New AbortFault
+        CallPlugin(Function()
+                       Call_()
+                       Return True
+                   End Function)
     End Sub
 
     Private Function CallPlugin(ByVal Call_ As Func(Of Boolean)) As Boolean
@@ -267,7 +260,7 @@ Public Class Parser
                         Actions.Add(New KeyValuePair(Of Integer, XRDB4_Extras.Plugin.ItemNanoRequirement())(ActionNum, Reqs))
                     Next
                 Case Else
-                    Throw New FormatFault("Unknown chunk " & Chunk & " at payload offset " & (BR.BaseStream.Position - 4))
+                    Throw New InvalidDataException("Unknown chunk " & Chunk & " at payload offset " & (BR.BaseStream.Position - 4))
             End Select
         Loop
 
@@ -312,7 +305,7 @@ Public Class Parser
             Case 53044, 53048, 53057, 53134
                 Args.Add(ReadText(BR, BR.ReadInt32))
             Case Else
-                Throw New FormatFault("Unknown function " & F.FunctionNum & " at payload offset " & (BR.BaseStream.Position - 4))
+                Throw New InvalidDataException("Unknown function " & F.FunctionNum & " at payload offset " & (BR.BaseStream.Position - 4))
         End Select
         F.FunctionArgs = Args.ToArray
         TraceStep("Function {0}: {1} requirements, ticks {2} every {3}, target {4}, args ({5})", F.FunctionNum, F.FunctionReqs.Length, F.TickCount, F.TickInterval, F.Target, Join(F.FunctionArgs, ", "))
@@ -346,6 +339,11 @@ Public Class Parser
             Reqs.Add(Req)
         Next
         Return Reqs.ToArray
+    End Function
+
+    ''' <summary>The end record: type, id and length all 0.</summary>
+    Private Function IsEnd(ByVal R As gzbFile.FileXRDB4Record) As Boolean
+        Return R.RecordType = 0 AndAlso R.RecordNum = 0 AndAlso R.RecordLen = 0
     End Function
 
     ''' <summary>A count stored as (count + 1) * 1009.</summary>
