@@ -126,69 +126,69 @@ Module Helpers
         F.LoadPlugins()
         Return F
     End Function
-
-    ''' <summary>A test plugin that writes down every call, and can abort or throw on one.</summary>
-    Class Recorder
-        Implements Plugin
-        Public Calls As New List(Of String)
-        Public AbortOn As String = "", ThrowOn As String = "", Accept As Boolean = True
-        Public Event Abort(ByVal Message As String) Implements Plugin.Abort
-        Public Event ChangePriority(ByVal Priority As Threading.ThreadPriority) Implements Plugin.ChangePriority
-        Private Sub Log(ByVal S As String)
-            Calls.Add(S)
-            If ThrowOn <> "" AndAlso S.StartsWith(ThrowOn) Then Throw New InvalidOperationException("test")
-            If AbortOn <> "" AndAlso S.StartsWith(AbortOn) Then RaiseEvent Abort("stop at " & S)
-        End Sub
-        Public Function ExtractInfo() As ExtractRecordDictionary.ExtractRecord() Implements Plugin.ExtractInfo
-            Return {}
-        End Function
-        Public Sub Parse_Begin(ByVal OutputPath As String, ByVal AOVersion As String, ByVal SkippedCompare As Boolean, ByVal CommandLine As String) Implements Plugin.Parse_Begin
-            Log(String.Format("Begin {0} {1} {2}", AOVersion, SkippedCompare, CommandLine))
-            RaiseEvent ChangePriority(Threading.ThreadPriority.BelowNormal)
-        End Sub
-        Public Sub Parse_End(ByVal Aborted As Boolean) Implements Plugin.Parse_End
-            Calls.Add("End " & Aborted)
-        End Sub
-        Public Function ItemNano_Begin(ByVal AOID As Integer, ByVal IsNano As Boolean, ByVal ChangeState As Plugin.ChangeStates) As Boolean Implements Plugin.ItemNano_Begin
-            Log(String.Format("ItemNano_Begin {0} {1} {2}", AOID, IsNano, ChangeState))
-            Return Accept
-        End Function
-        Public Sub ItemNano(ByVal Info As Plugin.ItemNanoInfo, ByVal Attributes() As Plugin.ItemNanoKeyVal) Implements Plugin.ItemNano
-            Log(String.Format("ItemNano {0}|{1}|{2}", Info.Name, Info.Description, String.Join(",", Array.ConvertAll(Attributes, Function(A) A.AttrKey & "=" & A.AttrVal))))
-        End Sub
-        Public Sub ItemNanoAction(ByVal ActionNum As Integer, ByVal Requirements() As Plugin.ItemNanoRequirement) Implements Plugin.ItemNanoAction
-            Log(String.Format("Action {0} {1}", ActionNum, Reqs(Requirements)))
-        End Sub
-        Public Sub ItemNanoAttackAndDefense(ByVal Attack() As Plugin.ItemNanoKeyVal, ByVal Defense() As Plugin.ItemNanoKeyVal) Implements Plugin.ItemNanoAttackAndDefense
-            Log(String.Format("AttackDefense {0}/{1}", Attack.Length, Defense.Length))
-        End Sub
-        Public Sub ItemNanoEventAndFunctions(ByVal EventNum As Integer, ByVal Functions() As Plugin.ItemNanoFunction) Implements Plugin.ItemNanoEventAndFunctions
-            Log(String.Format("Event {0} {1}", EventNum, String.Join(";", Array.ConvertAll(Functions, Function(F) String.Format("{0} {1} {2} {3} [{4}] ({5})", F.FunctionNum, F.Target, F.TickCount, F.TickInterval, Reqs(F.FunctionReqs), String.Join(",", F.FunctionArgs))))))
-        End Sub
-        Public Sub ItemNanoAnimSets(ByVal ActionNum As Integer, ByVal AnimData() As Integer) Implements Plugin.ItemNanoAnimSets
-            Log(String.Format("Anim {0} {1}", ActionNum, String.Join(",", AnimData)))
-        End Sub
-        Public Sub ItemNanoSoundSets(ByVal ActionNum As Integer, ByVal AnimData() As Integer) Implements Plugin.ItemNanoSoundSets
-            Log(String.Format("Sound {0} {1}", ActionNum, String.Join(",", AnimData)))
-        End Sub
-        Public Sub ItemNano_End() Implements Plugin.ItemNano_End
-            Log("ItemNano_End")
-        End Sub
-        Public Function OtherData_Begin(ByVal AOID As Integer, ByVal RecordType As Integer, ByVal ChangeState As Plugin.ChangeStates) As Boolean Implements Plugin.OtherData_Begin
-            Log(String.Format("Other_Begin {0} {1} {2}", RecordType, AOID, ChangeState))
-            Return Accept
-        End Function
-        Public Sub OtherData(ByVal BinaryData() As Byte) Implements Plugin.OtherData
-            Log("Other " & BitConverter.ToString(BinaryData))
-        End Sub
-        Public Sub OtherData_End() Implements Plugin.OtherData_End
-            Log("Other_End")
-        End Sub
-        Private Function Reqs(ByVal R() As Plugin.ItemNanoRequirement) As String
-            Return String.Join(";", Array.ConvertAll(R, Function(Q) String.Format("{0} {1} {2} {3} {4}", Q.Target, Q.AttrNum, Q.MainOp, Q.AttrValue, Q.ChildOp)))
-        End Function
-    End Class
 End Module
+
+''' <summary>A test plugin that writes down every call, and can abort or throw on one.</summary>
+Public Class Recorder
+    Implements Plugin
+    Public Calls As New List(Of String)
+    Public AbortOn As String = "", ThrowOn As String = "", Accept As Boolean = True
+    Public Event Abort(ByVal Message As String) Implements Plugin.Abort
+    Public Event ChangePriority(ByVal Priority As Threading.ThreadPriority) Implements Plugin.ChangePriority
+    Private Sub Log(ByVal S As String)
+        Calls.Add(S)
+        If ThrowOn <> "" AndAlso S.StartsWith(ThrowOn) Then Throw New InvalidOperationException("test")
+        If AbortOn <> "" AndAlso S.StartsWith(AbortOn) Then RaiseEvent Abort("stop at " & S)
+    End Sub
+    Public Function ExtractInfo() As ExtractRecordDictionary.ExtractRecord() Implements Plugin.ExtractInfo
+        Return {}
+    End Function
+    Public Sub Parse_Begin(ByVal OutputPath As String, ByVal AOVersion As String, ByVal SkippedCompare As Boolean, ByVal CommandLine As String) Implements Plugin.Parse_Begin
+        Log(String.Format("Begin {0} {1} {2}", AOVersion, SkippedCompare, CommandLine))
+        RaiseEvent ChangePriority(Threading.ThreadPriority.BelowNormal)
+    End Sub
+    Public Sub Parse_End(ByVal Aborted As Boolean) Implements Plugin.Parse_End
+        Calls.Add("End " & Aborted)
+    End Sub
+    Public Function ItemNano_Begin(ByVal AOID As Integer, ByVal IsNano As Boolean, ByVal ChangeState As Plugin.ChangeStates) As Boolean Implements Plugin.ItemNano_Begin
+        Log(String.Format("ItemNano_Begin {0} {1} {2}", AOID, IsNano, ChangeState))
+        Return Accept
+    End Function
+    Public Sub ItemNano(ByVal Info As Plugin.ItemNanoInfo, ByVal Attributes() As Plugin.ItemNanoKeyVal) Implements Plugin.ItemNano
+        Log(String.Format("ItemNano {0}|{1}|{2}", Info.Name, Info.Description, String.Join(",", Array.ConvertAll(Attributes, Function(A) A.AttrKey & "=" & A.AttrVal))))
+    End Sub
+    Public Sub ItemNanoAction(ByVal ActionNum As Integer, ByVal Requirements() As Plugin.ItemNanoRequirement) Implements Plugin.ItemNanoAction
+        Log(String.Format("Action {0} {1}", ActionNum, Reqs(Requirements)))
+    End Sub
+    Public Sub ItemNanoAttackAndDefense(ByVal Attack() As Plugin.ItemNanoKeyVal, ByVal Defense() As Plugin.ItemNanoKeyVal) Implements Plugin.ItemNanoAttackAndDefense
+        Log(String.Format("AttackDefense {0}/{1}", Attack.Length, Defense.Length))
+    End Sub
+    Public Sub ItemNanoEventAndFunctions(ByVal EventNum As Integer, ByVal Functions() As Plugin.ItemNanoFunction) Implements Plugin.ItemNanoEventAndFunctions
+        Log(String.Format("Event {0} {1}", EventNum, String.Join(";", Array.ConvertAll(Functions, Function(F) String.Format("{0} {1} {2} {3} [{4}] ({5})", F.FunctionNum, F.Target, F.TickCount, F.TickInterval, Reqs(F.FunctionReqs), String.Join(",", F.FunctionArgs))))))
+    End Sub
+    Public Sub ItemNanoAnimSets(ByVal ActionNum As Integer, ByVal AnimData() As Integer) Implements Plugin.ItemNanoAnimSets
+        Log(String.Format("Anim {0} {1}", ActionNum, String.Join(",", AnimData)))
+    End Sub
+    Public Sub ItemNanoSoundSets(ByVal ActionNum As Integer, ByVal AnimData() As Integer) Implements Plugin.ItemNanoSoundSets
+        Log(String.Format("Sound {0} {1}", ActionNum, String.Join(",", AnimData)))
+    End Sub
+    Public Sub ItemNano_End() Implements Plugin.ItemNano_End
+        Log("ItemNano_End")
+    End Sub
+    Public Function OtherData_Begin(ByVal AOID As Integer, ByVal RecordType As Integer, ByVal ChangeState As Plugin.ChangeStates) As Boolean Implements Plugin.OtherData_Begin
+        Log(String.Format("Other_Begin {0} {1} {2}", RecordType, AOID, ChangeState))
+        Return Accept
+    End Function
+    Public Sub OtherData(ByVal BinaryData() As Byte) Implements Plugin.OtherData
+        Log("Other " & BitConverter.ToString(BinaryData))
+    End Sub
+    Public Sub OtherData_End() Implements Plugin.OtherData_End
+        Log("Other_End")
+    End Sub
+    Private Function Reqs(ByVal R() As Plugin.ItemNanoRequirement) As String
+        Return String.Join(";", Array.ConvertAll(R, Function(Q) String.Format("{0} {1} {2} {3} {4}", Q.Target, Q.AttrNum, Q.MainOp, Q.AttrValue, Q.ChildOp)))
+    End Function
+End Class
 
 Module Programs
     ''' <summary>A copy of the program's folder (exe, libraries, Config, Plugins) with this config.</summary>

@@ -19,17 +19,33 @@ Public Class ProgramTests
 
     <Fact>
     Public Sub Plugins_Are_Found_And_The_Last_One_Is_Reselected()
-        LastPlugin = SimpleSQL
-        Dim F As frmXRDB4 = NewForm()
-        Assert.True(F.LoadPlugins())
-        Assert.Equal({"XRDB4_SimpleSQL", "XRDB4_SimpleSQL"}, {F.lvPlugins.Items(0).Text, F.lvPlugins.Items(0).SubItems(1).Text})
-        Assert.Equal(SimpleSQL, Main.Plugin.GetType.FullName)
-        Assert.Equal({"Items 0xF4254", "NanoPrograms 0xFDE85"}, F.lvExtractTypes.Items.Cast(Of ListViewItem).Select(Function(I) I.SubItems(1).Text & " " & I.SubItems(2).Text))
-        ' A plugin that is gone falls back to the first one found.
-        LastPlugin = "Gone.Plugin"
-        Assert.False(F.LoadPlugins())
-        Assert.Equal(0, F.lvPlugins.SelectedIndices(0))
-        Assert.Equal(SimpleSQL, LastPlugin)
+        ' The tests' own plugin is a second DLL, under a name that the folder lists after
+        ' XRDB4_SimpleSQL.dll, while the sorted list shows it first.
+        Dim Plugins As String = Path.Combine(XRDB4.AppPath(), "Plugins"), Copy As String = ""
+        For i As Integer = 1 To 50
+            Copy = Path.Combine(Plugins, "Tests" & i & ".dll")
+            File.Copy(GetType(Recorder).Assembly.Location, Copy)
+            If Path.GetFileName(Directory.GetFiles(Plugins, "*.dll").Last) = Path.GetFileName(Copy) Then Exit For
+            File.Delete(Copy)
+        Next
+        Try
+            Dim F As frmXRDB4 = NewForm()
+            Assert.Equal({"Tests Recorder", "XRDB4_SimpleSQL XRDB4_SimpleSQL"}, F.lvPlugins.Items.Cast(Of ListViewItem).Select(Function(I) I.Text & " " & I.SubItems(1).Text))
+            For Each Name As String In {"Tests.Recorder", SimpleSQL}
+                LastPlugin = Name
+                Assert.True(F.LoadPlugins())
+                Assert.Equal(Name, Main.Plugin.GetType.FullName)
+                Assert.Equal(Name, LastPlugin)
+            Next
+            Assert.Equal({"Items 0xF4254", "NanoPrograms 0xFDE85"}, F.lvExtractTypes.Items.Cast(Of ListViewItem).Select(Function(I) I.SubItems(1).Text & " " & I.SubItems(2).Text))
+            ' A plugin that is gone falls back to the first one listed.
+            LastPlugin = "Gone.Plugin"
+            Assert.False(F.LoadPlugins())
+            Assert.Equal(0, F.lvPlugins.SelectedIndices(0))
+            Assert.Equal("Tests.Recorder", LastPlugin)
+        Finally
+            File.Delete(Copy)
+        End Try
     End Sub
 
     <Fact>

@@ -76,7 +76,7 @@ Public Class frmXRDB4
       ' AppPath is joined without a separator, so it must end with one. The debug trace page path
       ' relies on the same rule.
       Dim plug_dir As String = String.Format("{0}Plugins", AppPath)
-      Dim plug_idx As Integer = -1
+      Dim plug_item As ListViewItem = Nothing
       PluginDLLs.Clear()
       lvPlugins.Items.Clear()
 
@@ -109,11 +109,11 @@ Public Class frmXRDB4
                            LV_Item.SubItems.Add(LV_Data(1))
                            LV_Item.SubItems.Add(PluginAssembly.GetName.Version.ToString())
                            lvPlugins.Items.Add(LV_Item)
-                           Dim LVid As Integer = lvPlugins.Items.Count - 1
 
-                           ' The case-insensitive match reselects the plugin used last.
+                           ' The case-insensitive match reselects the plugin used last. The list
+                           ' is sorted, so its index is read once every plugin is in.
                            If LCase(asmType.FullName) = LCase(LastPlugin) Then
-                              plug_idx = LVid
+                              plug_item = LV_Item
                            End If
                         Else
                            Trace.WriteLine(String.Format("Dupe Plugin Ignored: {0}{1}{0} in dll {0}{2}{0}.", Chr(34), asmType.FullName, CurrentFile.FullName))
@@ -132,7 +132,7 @@ Public Class frmXRDB4
 
       ' Falls back to the first plugin when the last one is gone. The result is True only if the
       ' last plugin was found.
-      If plug_idx = -1 Then
+      If plug_item Is Nothing Then
          If lvPlugins.Items.Count > 0 Then
             lvPlugins.SelectedIndices.Clear()
             lvPlugins.SelectedIndices.Add(0)
@@ -140,10 +140,10 @@ Public Class frmXRDB4
       Else
          If lvPlugins.Items.Count > 0 Then
             lvPlugins.SelectedIndices.Clear()
-            lvPlugins.SelectedIndices.Add(plug_idx)
+            lvPlugins.SelectedIndices.Add(plug_item.Index)
          End If
       End If
-      Return plug_idx > -1
+      Return plug_item IsNot Nothing
    End Function
 
    Private Sub btnAOPath_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnAOPath.Click
