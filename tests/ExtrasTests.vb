@@ -17,6 +17,9 @@ Public Class ExtrasTests
         Cfg("Settings").KeyValue("Key2") = "saved"
         Assert.True(Cfg.Save(FN))
         Assert.Equal({"[EMPTY]", "", "[SETTINGS]", "KEY1 = ""second""", "KEY2 = ""saved""", "OTHER = ""x=y""", ""}, File.ReadAllLines(FN))
+        Cfg.RemoveSection("Missing")
+        Cfg.RemoveSection(" empty")
+        Assert.Equal({"SETTINGS"}, Cfg.Sections.Select(Function(S) S.Name))
         Assert.True(New cfgFile().Load(FN))
         Assert.False(Cfg.Load(FN & ".missing"))
         Assert.Throws(Of Exception)(Function() New cfgFile(FN & ".missing"))

@@ -190,6 +190,17 @@ Public Class Recorder
     End Function
 End Class
 
+Namespace Global.Three.Part
+    ''' <summary>A plugin with a three-part name whose ExtractInfo gives nothing.</summary>
+    Public Class Recorder
+        Inherits Global.Tests.Recorder
+        Implements Plugin
+        Public Shadows Function ExtractInfo() As ExtractRecordDictionary.ExtractRecord() Implements Plugin.ExtractInfo
+            Return Nothing
+        End Function
+    End Class
+End Namespace
+
 Module Programs
     ''' <summary>A copy of the program's folder (exe, libraries, Config, Plugins) with this config.</summary>
     Function ProgramFolder(ByVal Config As String) As String

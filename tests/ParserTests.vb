@@ -36,14 +36,14 @@ Public Class ParserTests
     Public Sub Parse_Job_Writes_The_SimpleSQL_Script()
         LastPlugin = SimpleSQL
         Form = NewForm()
-        Dim Item() As Byte = New Payload().Head("Gun", "It's a gun", 54, 12) _
+        Dim Item() As Byte = New Payload().Head("G" & ChrW(252) & "n", "It's a gun", 54, 12) _
             .Ints(22, 0).N3F1(1).Ints(6).N3F1(1).Ints(16, 200, 2) _
             .Ints(2, 14).N3F1(1).Ints(53045, 0, 0, 0, 1, 0, 2, 0, 79, 5).Bytes
         Dim File1 As String = ItemFile(Item)
         Assert.Equal(Parser.ParserReturns.Success, Parse(File1))
         Assert.Equal(1, TotalParsed)
         Dim Sql As String = File.ReadAllText(Path.Combine(OutDir, "XRDB4-SimpleSQL_v18.08.52.00.sql"))
-        Assert.Contains("INSERT INTO `items` VALUES ('1001','0','Gun','It\'s a gun');", Sql)
+        Assert.Contains("INSERT INTO `items` VALUES ('1001','0','G" & ChrW(252) & "n','It\'s a gun');", Sql)
         Assert.Contains("INSERT INTO `attributes` VALUES ('1001','0','54','12');", Sql)
         Assert.Contains("INSERT INTO `requirements` VALUES ('1001','0','1','0','1','19','16','2','200','999');", Sql)
         Assert.Contains("INSERT INTO `functions` VALUES ('1001','1','1','53045','2','1','0');", Sql)
@@ -60,6 +60,15 @@ Public Class ParserTests
         Assert.Equal(Parser.ParserReturns.Aborted, Parse(File1, Old))
         Assert.StartsWith("This plugin requires a full parse.", Parser.AbortMsg)
         Assert.Empty(Directory.GetFiles(OutDir, "*.sql"))
+    End Sub
+
+    <Fact>
+    Public Sub The_SimpleSQL_Writer_Keeps_A_Closed_Script_And_Creates_Its_Database_Once()
+        Dim FN As String = Path.Combine(OutDir, "writer.sql")
+        Dim Writer As Object = Activator.CreateInstance(Reflection.Assembly.LoadFrom(Path.Combine(AppPath(), "Plugins", "XRDB4_SimpleSQL.dll")).GetType("XRDB4_SimpleSQL.Tables.SQL_Writter"), FN, False)
+        Writer.Close(False)
+        CType(Writer, IDisposable).Dispose()
+        Assert.Contains("CREATE DATABASE IF NOT EXISTS `solrotec`;", File.ReadAllText(FN))
     End Sub
 
     <Fact>
@@ -130,6 +139,19 @@ Public Class ParserTests
         Assert.Contains(Reason, Trace)
         Assert.Contains("Record ID: 1002", Trace)
         Assert.Contains("42 61 64", Trace)
+        Assert.Equal("End True", R.Calls.Last)
+    End Sub
+
+    <Fact>
+    Public Sub A_Data_File_That_Ends_Before_Its_End_Record_Fails()
+        Dim R As Recorder = Recorder()
+        CurrentPatch = "18.08.52"
+        Dim FN As String = Path.Combine(OutDir, "cut.xrdb4")
+        Dim G As New gzbFile(FN, FileMode.Create, Compression.CompressionMode.Compress)
+        G.WriteHeader()
+        G.WriteRecord(New gzbFile.FileXRDB4Record With {.RecordType = 7, .RecordNum = 1, .RecordLen = 1, .RecordData = {1}})
+        G.Close()
+        Assert.Equal(Parser.ParserReturns.Failed, Parse(FN))
         Assert.Equal("End True", R.Calls.Last)
     End Sub
 

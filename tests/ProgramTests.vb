@@ -30,7 +30,7 @@ Public Class ProgramTests
         Next
         Try
             Dim F As frmXRDB4 = NewForm()
-            Assert.Equal({"Tests Recorder", "XRDB4_SimpleSQL XRDB4_SimpleSQL"}, F.lvPlugins.Items.Cast(Of ListViewItem).Select(Function(I) I.Text & " " & I.SubItems(1).Text))
+            Assert.Equal({"Tests Recorder", "Three Part", "XRDB4_SimpleSQL XRDB4_SimpleSQL"}, F.lvPlugins.Items.Cast(Of ListViewItem).Select(Function(I) I.Text & " " & I.SubItems(1).Text))
             For Each Name As String In {"Tests.Recorder", SimpleSQL}
                 LastPlugin = Name
                 Assert.True(F.LoadPlugins())
@@ -38,6 +38,18 @@ Public Class ProgramTests
                 Assert.Equal(Name, LastPlugin)
             Next
             Assert.Equal({"Items 0xF4254", "NanoPrograms 0xFDE85"}, F.lvExtractTypes.Items.Cast(Of ListViewItem).Select(Function(I) I.SubItems(1).Text & " " & I.SubItems(2).Text))
+            Assert.True(F.btnExtract.Enabled)
+            ' A plugin of three name parts is found by its whole name. It gives no types, so Extract
+            ' is disabled, and a click that reaches it stops at the plugin check.
+            LastPlugin = "Three.Part.Recorder"
+            Assert.True(F.LoadPlugins())
+            Assert.Equal(LastPlugin, Main.Plugin.GetType.FullName)
+            Assert.False(F.btnExtract.Enabled)
+            AOPath = MakeAOInstall("version 18.08.52") : ExtractPath = TempDir()
+            Dim Seen As New List(Of String)
+            AnswerMessageBox(Seen, "OK")
+            F.btnExtract_Click(Nothing, Nothing)
+            Assert.Contains("Plugin required for ExtractInfo", Seen)
             ' A plugin that is gone falls back to the first one listed.
             LastPlugin = "Gone.Plugin"
             Assert.False(F.LoadPlugins())
@@ -51,6 +63,8 @@ Public Class ProgramTests
     <Fact>
     Public Sub Data_Files_Are_Listed_By_Version_And_Plugin()
         ExtractPath = TempDir() : LastPlugin = SimpleSQL
+        ' With no data file only the NONE line is listed, and there is nothing to parse.
+        Assert.False(NewForm().btnParse.Enabled)
         Dim Mine As String = Path.Combine(ExtractPath, "XRDB4_SimpleSQL-XRDB4_SimpleSQL_")
         Dim Old As String = WriteDataFile(Mine & "18-08-51-00.xrdb4", "18.08.51")
         Dim Newer As String = WriteDataFile(Mine & "18-08-52-00.xrdb4", "18.08.52")
@@ -58,8 +72,13 @@ Public Class ProgramTests
         Using G As New Compression.GZipStream(File.Create(Path.Combine(ExtractPath, "XRDB4_SimpleSQL-XRDB4_SimpleSQL_old.xrdb4")), Compression.CompressionMode.Compress)
             G.Write(New Byte(15) {}, 0, 16)
         End Using
+        Dim Corrupt As String = Path.Combine(ExtractPath, "XRDB4_SimpleSQL-XRDB4_SimpleSQL_corrupt.xrdb4")
+        File.WriteAllBytes(Corrupt, {1, 2, 3})
         Dim F As frmXRDB4 = NewForm()
-        ' The newest file is the newer one, the next newest the older one; the bad header is left out.
+        Assert.True(F.btnParse.Enabled)
+        ' The newest file is the newer one, the next newest the older one; the bad header and the
+        ' corrupt file, closed again, are left out.
+        File.Open(Corrupt, FileMode.Open, FileAccess.ReadWrite, FileShare.None).Close()
         Assert.Equal(Newer, NewData)
         Assert.Equal(Old, OldData)
         Assert.Equal(2, F.lbParseNew.Items.Count)
@@ -76,6 +95,8 @@ Public Class ProgramTests
         Assert.Equal(14020103, pvInt("14.2.1.3"))
         Assert.Equal("18.08.52.00", pvStr(18085200))
         Assert.Equal("01-02-03-04", pvStr(1020304, "-"))
+        AOPath = MakeAOInstall("version 18.08.52_EP1")
+        Assert.Equal("18-08-52-00", PatchVersion("-"))
     End Sub
 
     <Fact>
@@ -83,6 +104,14 @@ Public Class ProgramTests
         Dim D As String = TempDir()
         Assert.True(CheckDataFile(WriteDataFile(Path.Combine(D, "ok.xrdb4"), "01.02.03")))
         Assert.False(CheckDataFile(Path.Combine(D, "missing.xrdb4")))
+        ' A corrupt file fails and is closed again; a data file open for reading can be checked.
+        Dim Corrupt As String = Path.Combine(D, "corrupt.xrdb4")
+        File.WriteAllBytes(Corrupt, {1, 2, 3})
+        Assert.False(CheckDataFile(Corrupt))
+        File.Open(Corrupt, FileMode.Open, FileAccess.ReadWrite, FileShare.None).Close()
+        Dim G As New gzbFile(Path.Combine(D, "ok.xrdb4"), FileMode.Open, Compression.CompressionMode.Decompress)
+        Assert.True(CheckDataFile(Path.Combine(D, "ok.xrdb4")))
+        G.Close()
         Assert.False(CheckDataFile(New gzbFile.FileXRDB4Header With {.Marker = DEADC0DE, .IDTag = XRDB, .Version = VerNum - 1}))
         Assert.False(CheckDataFile(New gzbFile.FileXRDB4Header With {.Marker = DEADC0DE, .IDTag = 0, .Version = VerNum}))
     End Sub

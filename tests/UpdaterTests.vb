@@ -44,14 +44,22 @@ Public Class UpdaterTests
     End Sub
 
     <Fact>
-    Public Sub The_Same_Version_Or_No_Site_Leaves_The_Program_Running()
-        Dim Folder As String = TempDir()
-        Directory.CreateDirectory(Path.Combine(Folder, "software", "XRDB4"))
-        File.WriteAllText(Path.Combine(Folder, "software", "XRDB4", "version.info"), Program.ProductVersion)
+    Public Sub The_Same_Or_An_Older_Version_A_Failed_Download_Or_No_Site_Leaves_The_Program_Running()
+        Dim Folder As String = TempDir(), Info As String = Path.Combine(Folder, "software", "XRDB4", "version.info")
+        Directory.CreateDirectory(Path.GetDirectoryName(Info))
         UpdaterSite = Site(Folder)
-        AnswerMessageBox(Seen, "OK")
+        For Each Version As String In {Program.ProductVersion, "4.4.0" & vbLf}
+            File.WriteAllText(Info, Version)
+            AnswerMessageBox(Seen, "OK")
+            RunUpdater()
+            Assert.Contains("This software is up to date.", Seen)
+            Seen.Clear()
+        Next
+        ' A newer version whose installer is not on the site.
+        File.WriteAllText(Info, "9.0.0")
+        AnswerMessageBox(Seen, "Yes", "OK")
         RunUpdater()
-        Assert.Contains("This software is up to date.", Seen)
+        Assert.StartsWith("There was an error while downloading the update", Seen.Last)
         Seen.Clear()
         UpdaterSite = "http://127.0.0.1:1"
         AnswerMessageBox(Seen, "OK")

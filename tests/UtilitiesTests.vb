@@ -44,6 +44,7 @@ Public Class UtilitiesTests
         Assert.Equal({"PVP, Moving", "Feature_16", "0", "2147483648", "5", "77"},
                      {L.AttributeValue(224, 5), L.AttributeValue(224, 65536), L.AttributeValue(224, 0), L.AttributeValue(224, 2147483648L), L.AttributeValue(47, 5), L.AttributeValue(1, 77)})
         Assert.Equal("ProjectileAC", L.AttributeValue(339, 90))
+        Assert.Equal({"Dry Wastes", "Wartorn Valley"}, {L.AttributeValue(471, Integer.MinValue), L.AttributeValue(472, Integer.MinValue)})
         Assert.Null(L.NanoFlagName(9))
     End Sub
 

@@ -121,7 +121,7 @@ Public Class Lookup
         MapsANames.Add(268435456, "Old Athen")
         MapsANames.Add(536870912, "Bay of Rome")
         MapsANames.Add(1073741824, "Clondyke")
-        MapsANames.Add(-2147483648, "Dry Wastes")
+        MapsANames.Add(CInt(-2147483648), "Dry Wastes")
 
         'MapsB
         MapsBNames.Add(0, "None")
@@ -147,7 +147,7 @@ Public Class Lookup
         MapsBNames.Add(268435456, "Mutant Domain")
         MapsBNames.Add(536870912, "Newland Desert")
         MapsBNames.Add(1073741824, "Wailing Wastes")
-        MapsBNames.Add(-2147483648, "Wartorn Valley")
+        MapsBNames.Add(CInt(-2147483648), "Wartorn Valley")
 
         'Fatness
         FatnessNames.Add(0, "Thin")

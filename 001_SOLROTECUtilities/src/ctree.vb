@@ -21,6 +21,7 @@ Public Module ctree
         Private udtAODBindex As New IIDX
         Private udtAODBseg As New ISEG2
         Private strIndexName As String
+        Private Pins As New List(Of Runtime.InteropServices.GCHandle)
 
         Public Sub New()
 
@@ -41,6 +42,7 @@ Public Module ctree
             If intResult <> 0 Then
                 ' On a failed open only ctree is shut down, and no output file is created.
                 intResult = UnInitialize()
+                FreePins()
                 Exit Function
             End If
             If lngRecType = -1 Then
@@ -50,6 +52,7 @@ Public Module ctree
             End If
             CloseDB(udtAODBfile)
             UnInitialize()
+            FreePins()
         End Function
 
         ''' <summary>
@@ -313,6 +316,7 @@ Public Module ctree
             intSuccess = FirstInSet(udtAODBfile.tfilno + 1, idx, tmpAddr, 4)
             Do While intSuccess = 0
                 lngSize = GetVariableRecLength(udtAODBfile.tfilno)
+                If lngSize > bytTemp.Length Then ReDim bytTemp(lngSize - 1)
                 lngPtr = AddrOf(bytTemp)
                 intResult = ReadVariableLengthRec(udtAODBfile.tfilno, lngPtr, lngSize)
                 ' A record that fails to read is skipped but still counted.
@@ -347,13 +351,13 @@ Public Module ctree
             lngCount = 0
             lngNext = 0
             lngPrev = -1
-            If Not FirstKey(udtAODBfile.tfilno + 1, AddrOf(keys)) Then
+            If FirstKey(udtAODBfile.tfilno + 1, AddrOf(keys)) = 0 Then
                 lngType = SwapEndian(keys(0))
                 lngCount = 1
 
                 lngNext = NextKey(udtAODBfile.tfilno + 1, AddrOf(keys))
-                ' The loop ends when the second segment repeats the previous key's.
-                Do While SwapEndian(keys(1)) <> lngPrev
+                ' The loop ends when NextKey finds no further key.
+                Do While lngNext = 0
                     lngInt = SwapEndian(keys(0))
                     If lngInt <> lngType Then
                         swrite.WriteLine(lngType & vbTab & lngCount)
@@ -411,7 +415,7 @@ Public Module ctree
             udtAODBindex.inulkey = 0            'nope, nulls not allowed
             udtAODBindex.iempchr = 0            'always 0
             udtAODBindex.inumseg = 2            'two segments
-            udtAODBindex.ridxnam = AddrOf(strIndexName) 'address of the index name
+            udtAODBindex.ridxnam = AddrOf(Text.Encoding.Default.GetBytes(strIndexName & vbNullChar)) 'address of the index name, as ANSI bytes
             udtAODBindex.aidxnam = 0            'isam, don't set it at all...
             udtAODBindex.altseq = 0             'not using an alternate collating sequence
             udtAODBindex.pvbyte = 0             'no unique values either
@@ -480,13 +484,25 @@ Public Module ctree
         End Structure
 
         ''' <summary>
-        ''' Pins the object and returns its address. ToInt32 throws OverflowException on an address
-        ''' above 32 bits, so this assumes a 32-bit process.
+        ''' Pins the object until FreePins and returns its address. ToInt32 throws OverflowException
+        ''' on an address above 32 bits, so this assumes a 32-bit process.
         ''' </summary>
         Private Function AddrOf(ByRef objIn As Object) As Int32
-            Dim intOutput As Int32 = System.Runtime.InteropServices.GCHandle.Alloc(objIn, Runtime.InteropServices.GCHandleType.Pinned).AddrOfPinnedObject.ToInt32
+            Dim Pin As Runtime.InteropServices.GCHandle = System.Runtime.InteropServices.GCHandle.Alloc(objIn, Runtime.InteropServices.GCHandleType.Pinned)
+            Pins.Add(Pin)
+            Dim intOutput As Int32 = Pin.AddrOfPinnedObject.ToInt32
             Return intOutput
         End Function
+
+        ''' <summary>
+        ''' Frees every pin that AddrOf took; DoExport calls it once ctree no longer uses them.
+        ''' </summary>
+        Private Sub FreePins()
+            For Each Pin As Runtime.InteropServices.GCHandle In Pins
+                Pin.Free()
+            Next
+            Pins.Clear()
+        End Sub
 
     End Class
 

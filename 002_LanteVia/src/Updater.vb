@@ -9,27 +9,38 @@ Public Class Updater
         Dim Base As String = URI & "/software/" & FVI.ProductName & "/"
 
         Dim WC As New WebClient
-        Dim Info As String
+        Dim Info As Version
         Try
-            Info = WC.DownloadString(Base & "version.info")
+            Info = New Version(WC.DownloadString(Base & "version.info").Trim)
         Catch ex As Exception
             Dialog.Dispose()
+            WC.Dispose()
             MsgBox(String.Format("There was an error while fetching the update information{0}{0}Details:{0}{1}", vbCrLf, ex.Message), MsgBoxStyle.Critical)
             Return False
         End Try
-        If Info <> FVI.ProductVersion Then
+        If Info > New Version(FVI.ProductVersion) Then
             If MsgBox("An update for this software is available." & vbCrLf & "Would you like to download it?", MsgBoxStyle.Question Or MsgBoxStyle.YesNo) = MsgBoxResult.No Then
                 Dialog.Dispose()
+                WC.Dispose()
                 Return False
             End If
             Dialog.Label1.Text = "Downloading Software Update... Please Wait."
             Dim File As String = "Install_" & FVI.ProductName & ".exe"
-            WC.DownloadFile(Base + File, Path & File)
+            Try
+                WC.DownloadFile(Base + File, Path & File)
+            Catch ex As Exception
+                Dialog.Dispose()
+                WC.Dispose()
+                MsgBox(String.Format("There was an error while downloading the update{0}{0}Details:{0}{1}", vbCrLf, ex.Message), MsgBoxStyle.Critical)
+                Return False
+            End Try
             Dialog.Dispose()
+            WC.Dispose()
             If MsgBox("Update downloaded successfully." & vbCrLf & "Would you like to install it?", MsgBoxStyle.Question Or MsgBoxStyle.YesNo) = MsgBoxResult.Yes Then Process.Start(Path & File)
             Return True
         Else
             Dialog.Dispose()
+            WC.Dispose()
             MsgBox("This software is up to date.", MsgBoxStyle.Information)
             Return False
         End If

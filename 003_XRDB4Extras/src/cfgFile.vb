@@ -211,7 +211,7 @@ Public NotInheritable Class cfgFile
     Public NotInheritable Class cfgSection
 
         Private myParent As cfgFile
-        Private myName As String
+        Private myName As String = ""
 
         Private myKeys As SortedList
 

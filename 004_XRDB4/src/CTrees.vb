@@ -41,6 +41,7 @@ Public NotInheritable Class CTrees
 
     Private GZB As gzbFile
     Private PB As ProgressBar
+    Private Pins As New List(Of GCHandle)
 
     Public Sub New(ByVal pbMarqee As ProgressBar)
         'Grab Ctree settings from cfg.
@@ -93,8 +94,8 @@ Public NotInheritable Class CTrees
         With udtAODBindex
             Dim tmp As Object
 
-            tmp = strIndexName
-            strIndexName = CType(tmp, String)
+            ' The ANSI library reads the name as bytes ending in a NUL, not as the UTF-16 string.
+            tmp = Text.Encoding.Default.GetBytes(strIndexName & vbNullChar)
             .ridxnam = AddrOf(tmp)
 
             ' The box is a copy, so each field must be filled before its box is taken. ix is set
@@ -132,7 +133,7 @@ Public NotInheritable Class CTrees
     Public Function Export(ByVal RecType As Integer) As Integer
 
         Dim sha As New MD5CryptoServiceProvider
-        Dim lngTotalFound As Integer = 0, keypos As New DWORDKey, blowsup As Short = 0
+        Dim lngTotalFound As Integer = 0, keypos As New DWORDKey, blowsup As Short = 0, Kept As Integer = Pins.Count
         ' Upper bound &HFFFFFF gives 16,777,216 bytes, the largest record this buffer can take.
         Dim b(&HFFFFFF) As Byte
 
@@ -186,6 +187,8 @@ Public NotInheritable Class CTrees
             DoEvents()
 
         End While
+        ' The buffer and the record pins of this export are no longer used by the library.
+        FreePins(Kept)
 
         Return lngTotalFound
     End Function
@@ -199,6 +202,7 @@ Public NotInheritable Class CTrees
         CloseDB(udtAODBfile)
 
         UnInitialize()
+        FreePins(0)
 
         CTError = 0
         GZB.Write(&HDEADC0DE)
@@ -220,16 +224,25 @@ Public NotInheritable Class CTrees
     End Function
 
     ''' <summary>
-    ''' The handle is not freed, so the object stays pinned. The returned 32-bit address matches the
-    ''' Integer pointer parameters of the declarations.
+    ''' The object stays pinned until FreePins frees the handle. The returned 32-bit address matches
+    ''' the Integer pointer parameters of the declarations.
     ''' </summary>
     Private Function AddrOf(ByRef objIn As Object) As Integer
         Dim hndl As GCHandle = GCHandle.Alloc(objIn, GCHandleType.Pinned)
+        Pins.Add(hndl)
         Dim ptr As IntPtr = hndl.AddrOfPinnedObject
         Dim lngPtr As Int32
         lngPtr = CInt(ptr.ToInt32)
         Return lngPtr
     End Function
+
+    ''' <summary>Frees the pins taken after the first Kept of them.</summary>
+    Private Sub FreePins(ByVal Kept As Integer)
+        Do While Pins.Count > Kept
+            Pins(Pins.Count - 1).Free()
+            Pins.RemoveAt(Pins.Count - 1)
+        Loop
+    End Sub
 
 #End Region
 

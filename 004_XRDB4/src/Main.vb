@@ -204,7 +204,7 @@ Module Main
     Public Function PatchVersion(Optional ByVal Glue As String = ".") As String
         If Not CheckAOPath() Then Return "XX.XX.XX.XX"
         Dim pv As String = My.Computer.FileSystem.ReadAllText(AOPath & "\version.id")
-        Return pvStr(pvInt(pv))
+        Return pvStr(pvInt(pv), Glue)
     End Function
     Public Function pvStr(ByVal pvi As Integer, Optional ByVal Glue As String = ".") As String
         Dim si As String
@@ -242,10 +242,17 @@ Module Main
     End Function
     Public Function CheckDataFile(ByVal FileName As String) As Boolean
         If Not My.Computer.FileSystem.FileExists(FileName) Then Return False
-        ' Only the header is decompressed, and the file is closed before the result is returned.
+        ' Only the header is decompressed, and the file is closed before the result is returned. A
+        ' header that cannot be read, as in a truncated or corrupt file, fails the check.
         Dim GS As New gzbFile(FileName, IO.FileMode.Open, IO.Compression.CompressionMode.Decompress)
-        Dim fH As gzbFile.FileXRDB4Header = GS.ReadHeader()
-        GS.Close()
+        Dim fH As gzbFile.FileXRDB4Header
+        Try
+            fH = GS.ReadHeader()
+        Catch ex As Exception
+            Return False
+        Finally
+            GS.Close()
+        End Try
         If Not CheckDataFile(fH) Then Return False
         Return True
     End Function

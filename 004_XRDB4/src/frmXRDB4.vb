@@ -108,6 +108,7 @@ Public Class frmXRDB4
                            LV_Item.Text = LV_Data(0)
                            LV_Item.SubItems.Add(LV_Data(1))
                            LV_Item.SubItems.Add(PluginAssembly.GetName.Version.ToString())
+                           LV_Item.Tag = asmType.FullName
                            lvPlugins.Items.Add(LV_Item)
 
                            ' The case-insensitive match reselects the plugin used last. The list
@@ -180,9 +181,9 @@ Public Class frmXRDB4
 
       Dim LI As ListViewItem = lvPlugins.SelectedItems(0)
       LVPC = LI.Index
-      ' PluginDLLs is keyed by full type name, so this rebuilt key matches only two-part names
-      ' such as Base.Name.
-      LastPlugin = LI.Text & "." & LI.SubItems(1).Text
+      ' PluginDLLs is keyed by full type name, which the item keeps whole, as the list shows only
+      ' its first two parts.
+      LastPlugin = LI.Tag
       Dim PluginType As Type = Reflection.Assembly.LoadFrom(PluginDLLs(LastPlugin)).GetType(LastPlugin)
       Plugin = CType(CreateInstance(PluginType), XRDB4_Extras.Plugin)
 
@@ -194,11 +195,12 @@ Public Class frmXRDB4
          ExtractRecords = Nothing
       End Try
 
-      ' A plugin that throws in ExtractInfo or returns nothing leaves the type list empty.
+      btnExtract.Enabled = EnableExtract()
+      ' A plugin that throws in ExtractInfo or returns nothing leaves the type list empty and
+      ' Extract disabled.
       If ExtractRecords Is Nothing Then Return
       If IsArray(ExtractRecords) = False Then Return
 
-      btnExtract.Enabled = EnableExtract()
       For i As Integer = 0 To ExtractRecords.Length - 1
          LI = lvExtractTypes.Items.Add("")
          LI.Checked = ExtractRecords(i).Checked
@@ -245,7 +247,7 @@ Public Class frmXRDB4
          End If
       End If
 
-      If Plugin Is Nothing Then
+      If Plugin Is Nothing OrElse ExtractRecords Is Nothing Then
          MsgBox("Plugin required for ExtractInfo", MsgBoxStyle.Critical)
          If JobExtract Then
             Shutdown(ExitCodes.InvalidPlugin)
@@ -395,10 +397,16 @@ Public Class frmXRDB4
       Dim DataFileRE As New Regex(LastPlugin & ".+?\.xrdb4", RegexOptions.IgnoreCase Or RegexOptions.Multiline Or RegexOptions.Singleline)
       For Each CurrentFile As FileInfo In ExtractData.GetFiles("*.xrdb4")
          Dim CurrentLE As New gzbFile(CurrentFile.FullName, FileMode.Open, System.IO.Compression.CompressionMode.Decompress)
-         Dim CurrentHead As gzbFile.FileXRDB4Header = CurrentLE.ReadHeader
-         CurrentLE.Close()
+         Dim CurrentHead As gzbFile.FileXRDB4Header
+         Try
+            CurrentHead = CurrentLE.ReadHeader
+         Catch ex As Exception
+            Continue For
+         Finally
+            CurrentLE.Close()
+         End Try
 
-         ' Files whose header fails CheckDataFile are not listed.
+         ' Files whose header cannot be read or fails CheckDataFile are not listed.
          If CheckDataFile(CurrentHead) = False Then Continue For
          ' LastPlugin goes into the pattern unescaped, so its dots match any character. A name
          ' only has to contain it, followed by at least one character and ".xrdb4".
@@ -433,7 +441,7 @@ Public Class frmXRDB4
       Else
          lbParseOld.SelectedIndex = 0
       End If
-      btnParse.Enabled = (lbParseNew.Items(lbParseNew.SelectedIndex) <> "NONE")
+      btnParse.Enabled = Not lbParseNew.Items(lbParseNew.SelectedIndex).StartsWith("NONE")
    End Sub
 
    Public Sub btnParse_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnParse.Click

@@ -12,10 +12,11 @@ Public NotInheritable Class gzbFile
     ''' <param name="FileMode">FileMode.Open for reading; FileMode.Create for writing</param>
     ''' <param name="CompressionMode">CompressionMode.Decompress for reading; CompressionMode.Compress for writing</param>
     Public Sub New(ByVal FileName As String, ByVal FileMode As FileMode, ByVal CompressionMode As CompressionMode)
-        ' FileShare.Read lets other processes read the file while it is open, but not write it.
-        FS = New FileStream(FileName, FileMode, FileAccess.ReadWrite, FileShare.Read)
+        ' FileShare.Read lets other processes read the file while it is open, but not write it. A
+        ' file opened to decompress is only read, so it can be read-only or open elsewhere too.
+        FS = New FileStream(FileName, FileMode, IIf(CompressionMode = CompressionMode.Compress, FileAccess.ReadWrite, FileAccess.Read), FileShare.Read)
         BR = New BinaryReader(FS)
-        BW = New BinaryWriter(FS)
+        If FS.CanWrite Then BW = New BinaryWriter(FS)
         ' Every Read and Write method goes through GZ, so all fields are compressed; BR and BW sit
         ' on the raw file stream.
         GZ = New GZipStream(FS, CompressionMode)
@@ -26,7 +27,7 @@ Public NotInheritable Class gzbFile
         GZ.Close()
         GZ.Dispose()
         BR.Close()
-        BW.Close()
+        If BW IsNot Nothing Then BW.Close()
         FS.Close()
         FS.Dispose()
         MyBase.Finalize()
@@ -112,11 +113,12 @@ Public NotInheritable Class gzbFile
             Return B
         End Using
     End Function
-    ''' <summary>Fills B from the GZip stream, which can return fewer bytes than asked for; at the end of the stream the rest stays 0.</summary>
+    ''' <summary>Fills B from the GZip stream, which can return fewer bytes than asked for; a stream that ends first throws, as Read does.</summary>
     Private Sub Fill(ByVal B() As Byte)
-        Dim N As Integer = 0, R As Integer = 1
-        Do While N < B.Length AndAlso R > 0
+        Dim N As Integer = 0, R As Integer
+        Do While N < B.Length
             R = GZ.Read(B, N, B.Length - N) : N += R
+            If R <= 0 Then Throw New EndOfStreamException()
         Loop
     End Sub
     ''' <summary>Read 32 bit Integer from gzb File</summary>

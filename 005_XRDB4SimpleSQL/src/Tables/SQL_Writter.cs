@@ -13,6 +13,7 @@ namespace XRDB4_SimpleSQL.Tables
         private FileStream FS = null;
         internal StreamWriter SW = null;
         private string _fileName;
+        private bool _closed;
 
         private Table_Items _items;
         private Table_Attributes _attrs;
@@ -33,15 +34,14 @@ namespace XRDB4_SimpleSQL.Tables
             _fileName = fileName;
             // FileMode.Create truncates an existing file of the same name.
             FS = new FileStream(fileName, FileMode.Create, FileAccess.Write, FileShare.ReadWrite);
-            // ASCII encoding turns any non-ASCII character into '?', even though the tables
-            // declare utf8.
-            SW = new StreamWriter(FS, Encoding.ASCII);
+            // UTF-8 without a byte order mark, as the tables declare utf8.
+            SW = new StreamWriter(FS, new UTF8Encoding(false));
             // The whole script runs as one transaction that is only committed by a Close that is
             // not aborted. The MyISAM tables do not roll back.
             SW.WriteLine("START TRANSACTION;");
             if(dropFirst)
                 SW.WriteLine("DROP DATABASE IF EXISTS `solrotec`;");
-            SW.WriteLine("CREATE DATABASE `solrotec`;");
+            SW.WriteLine("CREATE DATABASE IF NOT EXISTS `solrotec`;");
             SW.WriteLine("USE `solrotec`;");
             SW.WriteLine();
             // Construction order decides the order of the CREATE TABLE statements in the script.
@@ -55,7 +55,7 @@ namespace XRDB4_SimpleSQL.Tables
 
         /// <summary>
         /// Dispose counts as an abort, so the file is deleted; a normal finish must call
-        /// Close(false).
+        /// Close(false) first, after which Dispose does nothing.
         /// </summary>
         public void Dispose()
         {
@@ -64,6 +64,8 @@ namespace XRDB4_SimpleSQL.Tables
 
         public void Close(bool Aborted)
         {
+            if(_closed) return;
+            _closed = true;
             // COMMIT must be written before the writer closes.
             if(!Aborted) SW.WriteLine("COMMIT;");
             SW.Close();
