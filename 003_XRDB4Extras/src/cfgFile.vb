@@ -14,8 +14,6 @@ Public NotInheritable Class cfgFile
 
         mySections = New SortedList
 
-        mySections = New SortedList
-
         If LoadFile <> "" Then
 
             ' This exception is raised on any failure inside Load, not only a missing file.
@@ -34,7 +32,7 @@ Public NotInheritable Class cfgFile
     ''' </summary>
     Default Public ReadOnly Property GetSection(ByVal SectionName As String) As cfgSection
         Get
-            SectionName = SectionName.Trim(" "c, ControlChars.Tab).ToUpper.ToUpper()
+            SectionName = SectionName.Trim(" "c, ControlChars.Tab).ToUpper()
 
             Dim Sec As cfgSection = New cfgSection(Me)
 
@@ -60,7 +58,7 @@ Public NotInheritable Class cfgFile
     ''' </summary>
     Public Function AddSection(ByVal SectionName As String) As cfgSection
 
-        SectionName = SectionName.Trim(" "c, ControlChars.Tab).ToUpper.ToUpper
+        SectionName = SectionName.Trim(" "c, ControlChars.Tab).ToUpper
 
         If SectionExists(SectionName) Then
 
