@@ -89,7 +89,7 @@ Public NotInheritable Class CTrees
         udtAODBinit.sectors = CType(sec.KeyValue("sectors"), Int32)
 
         'Start setting up Ctree
-        udtAODBfile.pfilnam = AOPath & "\cd_image\data\db\ResourceDatabase"
+        udtAODBfile.pfilnam = AOPath & RDBPATH
 
         With udtAODBindex
             Dim tmp As Object
@@ -173,7 +173,7 @@ Public NotInheritable Class CTrees
 
                 ' Record layout: marker, first 8 header bytes, payload length, folded hash, then
                 ' the payload. Readers depend on this order.
-                GZB.Write(&HDEADC0DE)
+                GZB.Write(DEADC0DE)
                 GZB.Write(b, 0, 8)
                 GZB.Write(ilen)
                 GZB.Write(hash)
@@ -205,7 +205,7 @@ Public NotInheritable Class CTrees
         FreePins(0)
 
         CTError = 0
-        GZB.Write(&HDEADC0DE)
+        GZB.Write(DEADC0DE)
         GZB.Write(CTError)
         GZB.Write(CTError)
         GZB.Write(CTError)

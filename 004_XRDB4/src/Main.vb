@@ -193,8 +193,8 @@ Module Main
             ' A missing file shows a message box as well as returning False.
             If Not My.Computer.FileSystem.FileExists(s & "\anarchy.exe") Then Throw New Exception("")
             If Not My.Computer.FileSystem.FileExists(s & "\version.id") Then Throw New Exception("")
-            If Not My.Computer.FileSystem.FileExists(s & "\cd_image\data\db\ResourceDatabase.idx") Then Throw New Exception("")
-            If Not My.Computer.FileSystem.FileExists(s & "\cd_image\data\db\ResourceDatabase.dat") Then Throw New Exception("")
+            If Not My.Computer.FileSystem.FileExists(s & RDBPATH & ".idx") Then Throw New Exception("")
+            If Not My.Computer.FileSystem.FileExists(s & RDBPATH & ".dat") Then Throw New Exception("")
         Catch ex As Exception
             MsgBox("Invalid AO Install Path. Please locate your AO Folder.", MsgBoxStyle.Critical)
             Return False

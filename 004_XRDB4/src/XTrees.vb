@@ -19,7 +19,6 @@ Public Class XTrees
     Public Sub New(ByVal pbMarqee As ProgressBar)
         PB = pbMarqee
         PB.Style = ProgressBarStyle.Marquee
-        Dim DatFileIdentifier As String = "\cd_image\data\db\ResourceDatabase"
         Dim DatFileRegex As New Regex("ResourceDatabase.dat")
 
         Dim idx_file As bFile
@@ -36,7 +35,7 @@ Public Class XTrees
             End If
         Next
 
-        idx_file = New bFile(AOPath & "\cd_image\data\db\ResourceDatabase.idx")
+        idx_file = New bFile(AOPath & RDBPATH & ".idx")
         idx_file.Stream.BaseStream.Seek(12, SeekOrigin.Begin)
         BlockOffset = idx_file.Stream.ReadInt32
 

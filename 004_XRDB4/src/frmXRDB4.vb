@@ -208,7 +208,7 @@ Public Class frmXRDB4
          ' Record types show in hex, so 4096 becomes "0x1000".
          LI.SubItems.Add(String.Format("0x{0:X}", ExtractRecords(i).RecordType))
          LI.SubItems.Add("")
-         LI.ImageIndex = -1
+         LI.ImageIndex = ExtractImageBlank
       Next
 
       ' The file filter depends on LastPlugin, so the list is rebuilt on every plugin change.
@@ -275,7 +275,7 @@ Public Class frmXRDB4
       lblAOVersion.Text = CurrentPatch
 
       For i As Integer = 0 To lvExtractTypes.Items.Count - 1
-         lvExtractTypes.Items(i).ImageIndex = -1
+         lvExtractTypes.Items(i).ImageIndex = ExtractImageBlank
          lvExtractTypes.Items(i).SubItems(3).Text = ""
       Next
       lvExtractTypes.Enabled = False
@@ -301,16 +301,16 @@ Public Class frmXRDB4
       For i As Integer = 0 To ExtractRecords.Length - 1
          ' By image key, 2 is ARW05RT.ICO while a type is handled, 0 is GreenCheck.gif once it is
          ' exported, and 1 is RedX.gif when it is unchecked.
-         lvExtractTypes.Items(i).ImageIndex = 2
+         lvExtractTypes.Items(i).ImageIndex = ExtractImageCurrent
          If ExtractRecords(i).Checked Then
             rt = ExtractRecords(i).RecordType
-            lp = ((rt = 1000020 OrElse rt = 1040005) AndAlso pv < 14020100)
+            lp = ((rt = RDB_ITEM OrElse rt = RDB_NANO) AndAlso pv < 14020100)
             exp = xp.Export(rt, lp)
-            lvExtractTypes.Items(i).ImageIndex = 0
+            lvExtractTypes.Items(i).ImageIndex = ExtractImageGreenCheck
             lvExtractTypes.Items(i).SubItems(3).Text = FormatNumber(exp, 0)
             tp = tp + exp
          Else
-            lvExtractTypes.Items(i).ImageIndex = 1
+            lvExtractTypes.Items(i).ImageIndex = ExtractImageRedX
          End If
       Next
       xp.Dispose()
