@@ -1602,8 +1602,8 @@ Public Class Lookup
                         If tmp <> "" Then tmp = tmp & ", "
                         ' A set bit with no entry, such as 16 or 20 to 23, shows as "Feature_"
                         ' plus its position. For example, 65536 gives "Feature_16".
-                        If Not FeatureNames.Item(Convert.ToInt32(i)) = "" Then
-                            tmp = tmp & FeatureNames.Item(Convert.ToInt32(i))
+                        If Not FeatureNames.Item(i) = "" Then
+                            tmp = tmp & FeatureNames.Item(i)
                         Else
                             tmp = tmp & "Feature_" & i
                         End If
@@ -1615,7 +1615,7 @@ Public Class Lookup
             Case Else
 
                 ' Any attribute not listed above shows its value as plain digits.
-                AttributeValue = Replace(Replace(Replace(CStr(AttrValue), "Alignment/ClanTokens", "ClanTokens"), "Level/NCUCost", "Level"), "Strain/OmniTokens", "OmniTokens")
+                AttributeValue = CStr(AttrValue)
 
         End Select
 
@@ -1654,7 +1654,7 @@ Public Class Lookup
 
     Public Function FuncName(ByVal FuncNum As Integer) As String
         ' Uses the same fallback as ActionName, e.g. 53001 gives "Func_53001".
-        FuncName = FunctionNames.Item(Convert.ToInt32(FuncNum))
+        FuncName = FunctionNames.Item(FuncNum)
         If FuncName = "" Then FuncName = "Func_" & FuncNum
     End Function
 

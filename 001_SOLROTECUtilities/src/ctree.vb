@@ -273,14 +273,11 @@ Public Module ctree
         ''' </summary>
         Private Function SwapEndian(ByVal lngIn As Int32) As Int32
             Dim bytInput() As Byte
-            Dim bytOutput() As Byte
             bytInput = BitConverter.GetBytes(lngIn)
             If BitConverter.IsLittleEndian Then
                 Array.Reverse(bytInput)
             End If
-            bytOutput = bytInput
-            Dim intData As Int32 = BitConverter.ToInt32(bytOutput, 0)
-            Return intData
+            Return BitConverter.ToInt32(bytInput, 0)
         End Function
 
         ''' <summary>
@@ -490,8 +487,7 @@ Public Module ctree
         Private Function AddrOf(ByRef objIn As Object) As Int32
             Dim Pin As Runtime.InteropServices.GCHandle = System.Runtime.InteropServices.GCHandle.Alloc(objIn, Runtime.InteropServices.GCHandleType.Pinned)
             Pins.Add(Pin)
-            Dim intOutput As Int32 = Pin.AddrOfPinnedObject.ToInt32
-            Return intOutput
+            Return Pin.AddrOfPinnedObject.ToInt32
         End Function
 
         ''' <summary>

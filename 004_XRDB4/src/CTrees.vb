@@ -57,7 +57,7 @@ Public NotInheritable Class CTrees
 
         sec = cfg.GetSection("index")
 
-        strIndexName = CStr(sec.KeyValue("ridxnam"))
+        strIndexName = sec.KeyValue("ridxnam")
 
         udtAODBindex.ikeylen = CType(sec.KeyValue("ikeylen"), Int16)
         udtAODBindex.ikeytyp = CType(sec.KeyValue("ikeytyp"), Int16)
@@ -78,8 +78,8 @@ Public NotInheritable Class CTrees
         udtAODBfile.dnumidx = CType(sec.KeyValue("dnumidx"), Int16)
         udtAODBfile.ixtdsiz = CType(sec.KeyValue("ixtdsiz"), Int16)
         udtAODBfile.ifilmod = CType(sec.KeyValue("ifilmod"), Int16)
-        udtAODBfile.rfstfld = CStr(sec.KeyValue("rfstfld"))
-        udtAODBfile.rlstfld = CStr(sec.KeyValue("rlstfld"))
+        udtAODBfile.rfstfld = sec.KeyValue("rfstfld")
+        udtAODBfile.rlstfld = sec.KeyValue("rlstfld")
         udtAODBfile.tfilno = CType(sec.KeyValue("tfilno"), Int16)
 
         sec = cfg.GetSection("init")
@@ -101,10 +101,9 @@ Public NotInheritable Class CTrees
             ' The box is a copy, so each field must be filled before its box is taken. ix is set
             ' last so the index copy already holds ridxnam and seg.
             tmp = udtAODBseg
-            udtAODBseg = CType(tmp, ISEG2)
             .seg = AddrOf(tmp)
 
-            tmp = udtAODBindex : udtAODBindex = CType(tmp, IIDX)
+            tmp = udtAODBindex
             udtAODBfile.ix = AddrOf(tmp)
         End With
 
@@ -125,9 +124,6 @@ Public NotInheritable Class CTrees
 
         ' The marquee style stays until Dispose sets Blocks again.
         PB = pbMarqee : PB.Style = ProgressBarStyle.Marquee
-
-        Dim sec2 As cfgFile.cfgSection = cfg.GetSection("null")
-        Dim key As cfgFile.cfgKey = sec2.GetKey("null"), nullValue As String = key.Value
     End Sub
 
     Public Function Export(ByVal RecType As Integer) As Integer
@@ -230,10 +226,7 @@ Public NotInheritable Class CTrees
     Private Function AddrOf(ByRef objIn As Object) As Integer
         Dim hndl As GCHandle = GCHandle.Alloc(objIn, GCHandleType.Pinned)
         Pins.Add(hndl)
-        Dim ptr As IntPtr = hndl.AddrOfPinnedObject
-        Dim lngPtr As Int32
-        lngPtr = CInt(ptr.ToInt32)
-        Return lngPtr
+        Return hndl.AddrOfPinnedObject.ToInt32
     End Function
 
     ''' <summary>Frees the pins taken after the first Kept of them.</summary>

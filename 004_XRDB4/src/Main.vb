@@ -228,8 +228,7 @@ Module Main
             pvs &= Delimiter & "0"
         Next
         strVers = pvs.Split(Delimiter)
-        Dim Ver As Integer = Val(String.Format("{0:D2}{1:D2}{2:D2}{3:D2}", CInt(strVers(0)), CInt(strVers(1)), CInt(strVers(2)), CInt(strVers(3))))
-        Return Ver
+        Return Val(String.Format("{0:D2}{1:D2}{2:D2}{3:D2}", CInt(strVers(0)), CInt(strVers(1)), CInt(strVers(2)), CInt(strVers(3))))
     End Function
     Public Function ProgressValue(ByVal Min As Integer, ByVal Max As Integer) As Integer
         ' Max must be non-zero; e.g. 3 of 8 gives 37.5, which CInt rounds to 38.

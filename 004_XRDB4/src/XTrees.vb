@@ -1,5 +1,4 @@
 Imports System.IO
-Imports System.Text
 Imports System.IO.Compression
 Imports System.BitConverter
 Imports System.Math
@@ -207,8 +206,6 @@ Public Class XTrees
     Private Sub Decode_Item_Data(ByVal Header As Byte(), ByRef rData As Byte())
         Dim y As Integer
         Dim DecodeKey2 As ULong
-        Dim DecodedData As String
-
 
         Dim ItemID = BitConverter.ToInt32(Header, 14)
         DecodeKey2 = ItemID
@@ -219,9 +216,6 @@ Public Class XTrees
             DecodeKey2 = DecodeKey2 Mod 21023087759UL
             rData(y) = rData(y) Xor (DecodeKey2 And &HFF)
         Next
-
-        DecodedData = Encoding.UTF8.GetString(rData)
-
     End Sub
 End Class
 
