@@ -128,8 +128,8 @@ Public NotInheritable Class CTrees
 
     Public Function Export(ByVal RecType As Integer) As Integer
 
-        Dim sha As New MD5CryptoServiceProvider
-        Dim lngTotalFound As Integer = 0, keypos As New DWORDKey, blowsup As Short = 0, Kept As Integer = Pins.Count
+        Dim MD5 As New MD5CryptoServiceProvider
+        Dim lngTotalFound As Integer = 0, keypos As New DWORDKey, intSuccess As Short = 0, Kept As Integer = Pins.Count
         ' Upper bound &HFFFFFF gives 16,777,216 bytes, the largest record this buffer can take.
         Dim b(&HFFFFFF) As Byte
 
@@ -147,9 +147,9 @@ Public NotInheritable Class CTrees
         ' Index number tfilno + 1 is used for the set scan. A significant length of 4 matches all
         ' four key bytes, so only records of RecType are returned. A non-zero result ends the
         ' loop.
-        blowsup = FirstInSet(CType(udtAODBfile.tfilno + 1, Int16), keypos, AddrOf(vardoc), 4)
+        intSuccess = FirstInSet(CType(udtAODBfile.tfilno + 1, Int16), keypos, AddrOf(vardoc), 4)
 
-        While blowsup = 0
+        While intSuccess = 0
             len = GetVariableRecLength(udtAODBfile.tfilno)
 
             ' Records that fail to read are skipped and not counted, but the scan still moves on
@@ -159,7 +159,7 @@ Public NotInheritable Class CTrees
                 ' remainder are kept, so a 100-byte record gives ilen = 76, the payload being
                 ' bytes 24 to 99.
                 ilen = len - 24
-                h = sha.ComputeHash(b, 0, len)
+                h = MD5.ComputeHash(b, 0, len)
 
                 ' The 16-byte MD5 digest is folded to 64 bits by XOR of its two halves. It covers
                 ' the whole record, header included.
@@ -178,7 +178,7 @@ Public NotInheritable Class CTrees
                 lngTotalFound += 1
             End If
 
-            blowsup = NextInSet(CType(udtAODBfile.tfilno + 1, Int16), AddrOf(vardoc))
+            intSuccess = NextInSet(CType(udtAODBfile.tfilno + 1, Int16), AddrOf(vardoc))
             ' Lets the form repaint so the marquee keeps moving during a long scan.
             DoEvents()
 
@@ -194,19 +194,18 @@ Public NotInheritable Class CTrees
     ''' the file. The marker must come before Close.
     ''' </summary>
     Public Sub Dispose()
-        Dim CTError As Integer
+        Dim Zero As Integer = 0
         CloseDB(udtAODBfile)
 
         UnInitialize()
         FreePins(0)
 
-        CTError = 0
         GZB.Write(DEADC0DE)
-        GZB.Write(CTError)
-        GZB.Write(CTError)
-        GZB.Write(CTError)
-        GZB.Write(CTError)
-        GZB.Write(CTError)
+        GZB.Write(Zero)
+        GZB.Write(Zero)
+        GZB.Write(Zero)
+        GZB.Write(Zero)
+        GZB.Write(Zero)
 
         GZB.Close()
         PB.Style = ProgressBarStyle.Blocks

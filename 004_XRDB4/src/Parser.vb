@@ -165,16 +165,16 @@ Public Class Parser
     End Sub
 
     ''' <summary>Calls the plugin; an exception inside it means Crashed, an abort after it stops the parse.</summary>
-    Private Sub CallPlugin(ByVal Call_ As Action)
+    Private Sub CallPlugin(ByVal PluginCall As Action)
         CallPlugin(Function()
-                       Call_()
+                       PluginCall()
                        Return True
                    End Function)
     End Sub
 
-    Private Function CallPlugin(ByVal Call_ As Func(Of Boolean)) As Boolean
+    Private Function CallPlugin(ByVal PluginCall As Func(Of Boolean)) As Boolean
         InPlugin = True
-        Dim B As Boolean = Call_()
+        Dim B As Boolean = PluginCall()
         InPlugin = False
         If AbortRequested Then Throw New AbortFault
         Return B

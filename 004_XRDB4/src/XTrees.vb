@@ -48,7 +48,7 @@ Public Class XTrees
 
         idx_file.Stream.BaseStream.Seek(FirstOffset, SeekOrigin.Begin)
         Dim NextBlock, Records As Integer
-        Dim Flag As Short
+        Dim EntryCount As Short
         Dim RecID As String
         Do
             ' Lets the form process messages so the marquee keeps moving during the scan.
@@ -60,11 +60,11 @@ Public Class XTrees
                 Exit Do
             End If
             idx_file.Stream.ReadInt32()
-            Flag = idx_file.Stream.ReadInt16
+            EntryCount = idx_file.Stream.ReadInt16
             idx_file.Stream.ReadBytes(8)
-            ' Flag is this block's entry count. Each entry is a position and a big-endian type,
-            ' plus one more int only when the position is positive.
-            For Records = Flag To 1 Step -1
+            ' Each entry is a position and a big-endian type, plus one more int only when the
+            ' position is positive.
+            For Records = EntryCount To 1 Step -1
                 Dim RecPos As Integer = idx_file.Stream.ReadInt32
                 ' Keys are the decimal text of the type, which matches the CStr lookup in Export.
                 RecID = SwapEndian(idx_file.Stream.ReadInt32)
@@ -205,16 +205,16 @@ Public Class XTrees
 
     Private Sub Decode_Item_Data(ByVal Header As Byte(), ByRef rData As Byte())
         Dim y As Integer
-        Dim DecodeKey2 As ULong
+        Dim DecodeKey As ULong
 
         Dim ItemID = BitConverter.ToInt32(Header, 14)
-        DecodeKey2 = ItemID
+        DecodeKey = ItemID
         For y = 0 To rData.Length - 1
             ' After the Mod the key is below 21023087759, so this product stays under about 3.6e17
             ' and fits in a ULong.
-            DecodeKey2 = DecodeKey2 * 16850947
-            DecodeKey2 = DecodeKey2 Mod 21023087759UL
-            rData(y) = rData(y) Xor (DecodeKey2 And &HFF)
+            DecodeKey = DecodeKey * 16850947
+            DecodeKey = DecodeKey Mod 21023087759UL
+            rData(y) = rData(y) Xor (DecodeKey And &HFF)
         Next
     End Sub
 End Class

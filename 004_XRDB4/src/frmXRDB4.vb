@@ -12,10 +12,10 @@ Public Class frmXRDB4
 #Region "Form Handling"
    Private cParse As Parser
    Private Parsing As Boolean
-   Private AllowLVPC As Boolean = True
-   Private LVPC As Integer = 0
+   Private RestoreSelection As Boolean = True
+   Private SelectedPluginIndex As Integer = 0
 
-   Private Sub Form1_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
+   Private Sub frmXRDB4_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
       ' The window is shown and painted before the blocking work below.
       Show()
       Refresh()
@@ -85,8 +85,8 @@ Public Class frmXRDB4
          My.Computer.FileSystem.CreateDirectory(plug_dir)
       End If
 
-      Dim PluginDll As DirectoryInfo = New DirectoryInfo(String.Format("{0}Plugins", AppPath))
-      For Each CurrentFile As FileInfo In PluginDll.GetFiles("*.dll")
+      Dim PluginFolder As DirectoryInfo = New DirectoryInfo(plug_dir)
+      For Each CurrentFile As FileInfo In PluginFolder.GetFiles("*.dll")
          Try
             Trace.WriteLine(String.Format("Loading {0}{1}{0}...", Chr(34), CurrentFile.FullName))
             ' Any exception while loading or enumerating types skips the whole DLL after tracing
@@ -168,19 +168,19 @@ Public Class frmXRDB4
       ' A click on empty space lets SelectedIndexChanged restore the previous item, so a plugin
       ' stays selected. A click on an item blocks that, so the brief no-selection event while
       ' switching items does not snap back.
-      AllowLVPC = (lvPlugins.GetItemAt(e.X, e.Y) Is Nothing)
+      RestoreSelection = (lvPlugins.GetItemAt(e.X, e.Y) Is Nothing)
    End Sub
 
    Private Sub lvPlugins_SelectedIndexChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles lvPlugins.SelectedIndexChanged
       If lvPlugins.SelectedIndices.Count = 0 Then
-         If AllowLVPC Then
-            lvPlugins.Items(LVPC).Selected = True
+         If RestoreSelection Then
+            lvPlugins.Items(SelectedPluginIndex).Selected = True
          End If
          Exit Sub
       End If
 
       Dim LI As ListViewItem = lvPlugins.SelectedItems(0)
-      LVPC = LI.Index
+      SelectedPluginIndex = LI.Index
       ' PluginDLLs is keyed by full type name, which the item keeps whole, as the list shows only
       ' its first two parts.
       LastPlugin = LI.Tag
@@ -216,8 +216,8 @@ Public Class frmXRDB4
    End Sub
 
    Private Sub btnExtractPath_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnExtractPath.Click
-      Dim ExractPathFB As New FolderBrowserDialog()
-      With ExractPathFB
+      Dim ExtractPathFB As New FolderBrowserDialog()
+      With ExtractPathFB
          .Description = "Please locate where you want to extract data."
          .RootFolder = System.Environment.SpecialFolder.Desktop
          .ShowNewFolderButton = True
