@@ -337,7 +337,6 @@ Public Module ctree
             Dim swrite As IO.StreamWriter
             Dim lngType As Integer
             Dim lngCount As Integer
-            Dim lngPrev As Int32
             ' keys(0) receives the type and keys(1) the second segment, both big-endian.
             Dim keys(2) As Int32
             Dim lngNext As Int16
@@ -347,7 +346,6 @@ Public Module ctree
 
             lngCount = 0
             lngNext = 0
-            lngPrev = -1
             If FirstKey(udtAODBfile.tfilno + 1, AddrOf(keys)) = 0 Then
                 lngType = SwapEndian(keys(0))
                 lngCount = 1
@@ -362,7 +360,6 @@ Public Module ctree
                         lngCount = 0
                     End If
                     lngCount += 1
-                    lngPrev = SwapEndian(keys(1))
                     lngNext = NextKey(udtAODBfile.tfilno + 1, AddrOf(keys))
                     'in case of infinite loop, kill it here
                     If lngCount > 500000 Then

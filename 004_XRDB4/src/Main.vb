@@ -252,8 +252,7 @@ Module Main
         Finally
             GS.Close()
         End Try
-        If Not CheckDataFile(fH) Then Return False
-        Return True
+        Return CheckDataFile(fH)
     End Function
     Public Sub RunUpdater()
         Dim Updater As New Updater
